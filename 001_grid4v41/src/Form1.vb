@@ -81,7 +81,7 @@ Public Class Form1
             .Columns.Add("ColMaterial", "材料数")
             .Rows.Clear()
             .Columns("ColRegion").Width = 70
-            .Columns("Colnodes").Width = 70
+            .Columns("ColNodes").Width = 70
             .Columns("ColMaterial").Width = 50
         End With
 
@@ -126,9 +126,9 @@ Public Class Form1
 
             .Rows.Clear()
             .Columns("RegionNo").Width = 60
-            .Columns("Materialno").Width = 60       ' ← 追加
-            .Columns("Nrows").Width = 50       ' ← 追加
-            .Columns("Ncols").Width = 50       ' ← 追加
+            .Columns("MaterialNo").Width = 60       ' ← 追加
+            .Columns("NRows").Width = 50       ' ← 追加
+            .Columns("NCols").Width = 50       ' ← 追加
             .Columns("Ndn1").Width = 50
             .Columns("Ndn2").Width = 50
             .Columns("Ndn3").Width = 50
@@ -541,7 +541,7 @@ Public Class Form1
                 dgvBasic.Columns.Add("ColMaterial", "材料数")
                 dgvBasic.Rows.Clear()
                 .Columns("ColRegion").Width = 70
-                .Columns("Colnodes").Width = 70
+                .Columns("ColNodes").Width = 70
                 .Columns("ColMaterial").Width = 50
             End With
 
@@ -612,9 +612,9 @@ Public Class Form1
                 Next
                 .Rows.Clear()
                 .Columns("RegionNo").Width = 60
-                .Columns("Materialno").Width = 60
-                .Columns("Nrows").Width = 50
-                .Columns("Ncols").Width = 50
+                .Columns("MaterialNo").Width = 60
+                .Columns("NRows").Width = 50
+                .Columns("NCols").Width = 50
                 .Columns("Ndn1").Width = 50
                 .Columns("Ndn2").Width = 50
                 .Columns("Ndn3").Width = 50
