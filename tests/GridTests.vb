@@ -101,4 +101,84 @@ Module GridTests
         Dim drawn = Ink(Shot(Find(Of PictureBox)(f, "PictureBox1")))
         Check(drawn.Width > 100 AndAlso drawn.Height > 50, "regions not drawn: " & drawn.ToString())
     End Sub
+    Function Drawing(f As Form) As PictureBox
+        Return Find(Of PictureBox)(f, "PictureBox1")
+    End Function
+
+    ''' <summary>Right-drags a box round the whole drawing, answering the dialogs that follow.</summary>
+    Sub SelectAll(f As Form, ParamArray replies As Action(Of Form)())
+        Dim pb = Drawing(f)
+        Answering(Sub() Drag(pb, 3, 10, 10, pb.Width - 10, pb.Height - 10), replies)
+    End Sub
+
+    Function Isop41Processes() As List(Of Integer)
+        Dim found As New List(Of Integer)
+        For Each entry In Directory.GetDirectories("/proc")
+            Dim id As Integer
+            If Integer.TryParse(Path.GetFileName(entry), id) Then
+                Try
+                    If File.ReadAllText(entry & "/cmdline").Contains("isop41.exe") Then found.Add(id)
+                Catch ex As Exception ' the process ended meanwhile
+                End Try
+            End If
+        Next
+        Return found
+    End Function
+
+    ''' <summary>
+    ''' Clicks FEM > 実行, checks that it started isop41.exe and ends that process, and returns the
+    ''' fields of each line written to isop4meshresult.tmp.
+    ''' </summary>
+    Function Fem(f As Form) As String()()
+        File.Delete(FemFile)
+        Dim before = Isop41Processes()
+        Click(f, "保存ToolStripMenuItem")
+        Dim started As New List(Of Integer)
+        Check(Pump(Function()
+                       started = Isop41Processes().Except(before).ToList()
+                       Return started.Any()
+                   End Function, 10000), "isop41.exe was not started")
+        For Each id In started
+            Process.GetProcessById(id).Kill()
+        Next
+        Return File.ReadAllLines(FemFile).Select(Function(l) l.Split(","c).Select(Function(x) x.Trim()).Where(Function(x) x <> "").ToArray()).ToArray()
+    End Function
+
+    ''' <summary>The constraint records of a written FEM file, as "node,x flag,x value,y flag,y value".</summary>
+    Function Constraints(fem As String()()) As String()
+        Dim h = fem(0).Select(Function(x) CInt(x)).ToArray()
+        Return fem.Skip(1 + h(0) + h(1) + h(2)).Take(h(3)).Select(Function(r) String.Join(",", r)).ToArray()
+    End Function
+
+    ''' <summary>The load records of a written FEM file, as "node,fx,fy".</summary>
+    Function Loads(fem As String()()) As String()
+        Dim h = fem(0).Select(Function(x) CInt(x)).ToArray()
+        Return fem.Skip(1 + h(0) + h(1) + h(2) + h(3)).Take(h(4)).Select(Function(r) String.Join(",", r)).ToArray()
+    End Function
+
+    Public Sub ConstraintValuesReachFemFile()
+        Dim f = Meshed()
+        Click(f, "Xy方向変位同時拘束ToolStripMenuItem")
+        SelectAll(f, Press("OK"), Type("0.25"), Type("0"))
+        Check(Seen(0).StartsWith("選択された節点番号：") AndAlso Seen(0).Contains("15"), Seen(0))
+        Dim records = Constraints(Fem(f))
+        Check(records.Length = 15 AndAlso records.All(Function(r) r.EndsWith(",1,0.25,1,0")), String.Join(" | ", records))
+    End Sub
+
+    Public Sub DrawingPansAndZooms()
+        Dim f = Meshed()
+        Dim pb = Drawing(f)
+        Dim before = Ink(Shot(pb))
+        Dim x = before.X + before.Width \ 2, y = before.Y + before.Height \ 2
+        Drag(pb, 1, x, y, x - 30, y + 20)
+        Dim panned = Ink(Shot(pb))
+        Check(panned.Size = before.Size AndAlso panned.X - before.X = -30 AndAlso panned.Y - before.Y = 20, before.ToString() & " -> " & panned.ToString())
+        ' One wheel step enlarges by 1.1 about the pointer, here the middle of the mesh.
+        x -= 30 : y += 20
+        Xdo("mousemove", At(pb, x, y), "click", "1", "click", "4")
+        Dim zoomed = Ink(Shot(pb))
+        Check(Math.Abs(zoomed.Width / panned.Width - 1.1) < 0.02 AndAlso Math.Abs(zoomed.Height / panned.Height - 1.1) < 0.02 AndAlso
+              Math.Abs(zoomed.X + zoomed.Width / 2 - x) < 3 AndAlso Math.Abs(zoomed.Y + zoomed.Height / 2 - y) < 3,
+              panned.ToString() & " -> " & zoomed.ToString())
+    End Sub
 End Module

@@ -221,6 +221,7 @@ Public Class Form1
 
     Private Sub PictureBox1_MouseDown(sender As Object, e As MouseEventArgs) Handles PictureBox1.MouseDown
         If e.Button = MouseButtons.Left Then
+            PictureBox1.Focus()
             isDragging = True
             dragStart = e.Location
         ElseIf e.Button = MouseButtons.Right Then
@@ -1838,9 +1839,9 @@ Public Class Form1
             ' One record per constrained node: node, x flag, x value, y flag, y value.
             Print(2, CStr(ibound(i)) & ",  ")
             Print(2, CStr(ifix(2 * ibound(i) - 1)) & " , ")
-            Print(2, CStr(Format(uu(ibound(i)), "General Number")) & ",  ")
+            Print(2, CStr(Format(tu(2 * ibound(i) - 1), "General Number")) & ",  ")
             Print(2, CStr(ifix(2 * ibound(i))) & ",  ")
-            Print(2, CStr(Format(vv(ibound(i)), "General Number")) & vbCrLf)
+            Print(2, CStr(Format(tu(2 * ibound(i)), "General Number")) & vbCrLf)
         Next
         '' 荷重データの書き込み
         For i = 1 To nf
