@@ -111,6 +111,16 @@ Module GridTests
         Answering(Sub() Drag(pb, 3, 10, 10, pb.Width - 10, pb.Height - 10), replies)
     End Sub
 
+    ''' <summary>Ends the isop41 processes that are not among those running before.</summary>
+    Sub EndIsop41(before As List(Of Integer))
+        For Each id In Isop41Processes().Except(before)
+            Try
+                Process.GetProcessById(id).Kill()
+            Catch ex As Exception ' it ended meanwhile
+            End Try
+        Next
+    End Sub
+
     Function Isop41Processes() As List(Of Integer)
         Dim found As New List(Of Integer)
         For Each entry In Directory.GetDirectories("/proc")
@@ -133,14 +143,8 @@ Module GridTests
         File.Delete(FemFile)
         Dim before = Isop41Processes()
         Click(f, "保存ToolStripMenuItem")
-        Dim started As New List(Of Integer)
-        Check(Pump(Function()
-                       started = Isop41Processes().Except(before).ToList()
-                       Return started.Any()
-                   End Function, 10000), "isop41.exe was not started")
-        For Each id In started
-            Process.GetProcessById(id).Kill()
-        Next
+        Check(Pump(Function() Isop41Processes().Except(before).Any(), 10000), "isop41.exe was not started")
+        EndIsop41(before)
         Return File.ReadAllLines(FemFile).Select(Function(l) l.Split(","c).Select(Function(x) x.Trim()).Where(Function(x) x <> "").ToArray()).ToArray()
     End Function
 
@@ -180,5 +184,224 @@ Module GridTests
         Check(Math.Abs(zoomed.Width / panned.Width - 1.1) < 0.02 AndAlso Math.Abs(zoomed.Height / panned.Height - 1.1) < 0.02 AndAlso
               Math.Abs(zoomed.X + zoomed.Width / 2 - x) < 3 AndAlso Math.Abs(zoomed.Y + zoomed.Height / 2 - y) < 3,
               panned.ToString() & " -> " & zoomed.ToString())
+    End Sub
+
+    ''' <summary>A main window with the two-region model typed into its five grids.</summary>
+    Function Typed(Optional n As Integer = 3) As Form1
+        Dim f = Shown()
+        Dim rows = String.Format(TwoRegions, n).Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) l.Split(","c)).ToArray()
+        Find(Of DataGridView)(f, "dgvBasic").Rows.Add(rows(0).Skip(1).ToArray())
+        For Each r In rows.Skip(1).Take(13)
+            Find(Of DataGridView)(f, "dgvNodes").Rows.Add(r)
+        Next
+        For Each r In rows.Skip(14).Take(2)
+            Find(Of DataGridView)(f, "dgvRegionConn").Rows.Add(r)
+        Next
+        For Each r In rows.Skip(16).Take(2)
+            Find(Of DataGridView)(f, "dgvRegion").Rows.Add(r)
+        Next
+        Find(Of DataGridView)(f, "dgvMaterial").Rows.Add(rows(18))
+        Return f
+    End Function
+
+    Function Has(b As Bitmap, matches As Func(Of Color, Boolean)) As Boolean
+        Return Ink(b, matches) <> Rectangle.Empty
+    End Function
+
+    Function Blue(c As Color) As Boolean
+        Return c.B > 150 AndAlso c.R < 150 AndAlso c.G < 150
+    End Function
+
+    Function Red(c As Color) As Boolean
+        Return c.R > 150 AndAlso c.G < 150 AndAlso c.B < 150
+    End Function
+
+    Public Sub OpenRejectsBadNumbering()
+        Dim model = String.Format(TwoRegions, 3)
+        For Each bad In {({"2,5,0", "3,5,0"}, "データエラー  （粗節点番号） "),
+                         ({"Two regions,2,13,1", "Two regions,2,13,32"}, "材料数エラー （材料数 =< 30 ） "),
+                         ({"1,210000", "2,210000"}, "データエラー  （材料データ） ")}
+            Click(Shown(), "開くToolStripMenuItem", Choose(Csv("bad.csv", model.Replace(bad.Item1(0), bad.Item1(1)))))
+            Check(Seen.Skip(1).SequenceEqual({bad.Item2}), String.Join(" | ", Seen))
+        Next
+    End Sub
+
+    Public Sub ExportReadsBackIntoTheSameGrids()
+        Dim f = Opened()
+        Dim file = Path.Combine(Folder, "export.csv")
+        Click(f, "出力ToolStripMenuItem", Choose(file))
+        Check(Seen.Last() = "すべてのデータをまとめて CSV に出力しました。", String.Join(" | ", Seen))
+        Dim g = Shown()
+        Click(g, "開くToolStripMenuItem", Choose(file))
+        For Each grid In {"dgvBasic", "dgvNodes", "dgvRegionConn", "dgvRegion", "dgvMaterial"}
+            Check(Cells(Find(Of DataGridView)(g, grid)) = Cells(Find(Of DataGridView)(f, grid)), grid & ": " & Cells(Find(Of DataGridView)(g, grid)))
+        Next
+    End Sub
+
+    Public Sub QuitEndsTheProgram()
+        Dim info As New ProcessStartInfo("mono", """" & Path.Combine(Application.StartupPath, "Tests.exe") & """ quit") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using p = Process.Start(info)
+            Dim output = p.StandardOutput.ReadToEndAsync()
+            Check(p.WaitForExit(60000), "終了 did not end the program")
+            Check(Not output.Result.Contains("still running") AndAlso p.ExitCode = 0, output.Result)
+        End Using
+    End Sub
+
+    Public Sub MeshFromTypedGrids()
+        Dim f = Typed()
+        Click(f, "メッシュ分割ToolStripMenuItem", Press("Yes"))
+        Check(Seen.SequenceEqual({"領域図形正しいですか？"}), String.Join(" | ", Seen))
+        ' 9 points in each region, the 3 on the shared edge counted once.
+        Check(Status(f) = "節点数=15 , 要素数=8", Status(f))
+        Check(Has(Shot(Drawing(f)), Function(c) c.R < 200 AndAlso c.G > 200), "the mesh is not drawn")
+    End Sub
+
+    Public Sub MeshStopsOnNoOrBadCell()
+        Dim f = Typed()
+        Click(f, "メッシュ分割ToolStripMenuItem", Press("No"))
+        Check(Seen.SequenceEqual({"領域図形正しいですか？", "データを確認して下さい。"}), String.Join(" | ", Seen))
+        Check(Not Status(f).Contains("節点数"), Status(f))
+        f = Typed()
+        Find(Of DataGridView)(f, "dgvNodes").Rows(1).Cells("X").Value = "five"
+        Click(f, "メッシュ分割ToolStripMenuItem")
+        Check(Seen.Count = 2 AndAlso Seen(0).StartsWith("DGV読み込み中にエラー: ") AndAlso Seen(1) = "DGVデータの読み取りに失敗しました。", String.Join(" | ", Seen))
+        Check(Not Status(f).Contains("節点数"), Status(f))
+    End Sub
+
+    Public Sub RenumberingNarrowsBandwidthAndKeepsElements()
+        Dim written = Fem(Meshed(5))
+        Dim h = written(0).Select(Function(x) CInt(x)).ToArray()
+        Dim xy = written.Skip(1).Take(h(0)).ToDictionary(Function(r) CInt(r(0)), Function(r) New PointF(CSng(Double.Parse(r(1))), CSng(Double.Parse(r(2)))))
+        Dim elements = written.Skip(1 + h(0) + h(1)).Take(h(2)).Select(Function(r) r.Skip(1).Take(4).Select(Function(x) CInt(x)).ToArray()).ToList()
+        ' As generated, region 2's elements next to the shared edge span 25 node numbers.
+        Dim width = elements.Max(Function(e) e.Max() - e.Min())
+        Check(h(0) = 45 AndAlso h(2) = 32 AndAlso width <= 12, "bandwidth " & width)
+        ' Renumbered corners still name the corners of each 2.5 by 2.5 element, counter-clockwise.
+        For Each e In elements
+            Dim area = Enumerable.Range(0, 4).Sum(Function(i) xy(e(i)).X * xy(e((i + 1) Mod 4)).Y - xy(e((i + 1) Mod 4)).X * xy(e(i)).Y) / 2
+            Check(Math.Abs(area - 6.25) < 0.001, "element " & String.Join(",", e) & " area " & area)
+        Next
+    End Sub
+
+    Public Sub MeshWithNodeAndElementNumbers()
+        Dim f = Opened()
+        Click(f, "メッシュ分割節点番号表示ToolStripMenuItem")
+        Check(Status(f) = "節点数=15 , 要素数=8", Status(f))
+        Dim b = Shot(Drawing(f))
+        Check(Has(b, AddressOf Blue) AndAlso Has(b, AddressOf Red), "node or element numbers are not drawn")
+    End Sub
+
+    Public Sub EditedDivisionsCarryAcrossSharedEdges()
+        Dim f = Opened()
+        Dim grid = Find(Of DataGridView)(f, "dgvRegion")
+        For Each edit In {("NRows", "5"), ("NCols", "4")}
+            grid.CurrentCell = grid.Rows(0).Cells(edit.Item1)
+            grid.BeginEdit(True)
+            grid.EditingControl.Text = edit.Item2
+            grid.EndEdit()
+        Next
+        ' Rows run along the shared edge and reach region 2; columns do not.
+        Check(CStr(grid.Rows(1).Cells("NRows").Value) = "5" AndAlso CStr(grid.Rows(1).Cells("NCols").Value) = "3", Cells(grid))
+        Click(f, "メッシュ分割ToolStripMenuItem")
+        Check(Status(f) = "節点数=30 , 要素数=20", Status(f))
+    End Sub
+
+    Public Sub ConstraintsAndLoadsByDirection()
+        Dim f = Meshed()
+        For Each pick In {("X方向変位拘束ToolStripMenuItem", "0.5"), ("Y方向変位拘束ToolStripMenuItem", "-0.125"),
+                          ("X方向荷重ToolStripMenuItem", "3"), ("Y方向荷重ToolStripMenuItem", "4")}
+            Click(f, pick.Item1)
+            SelectAll(f, Press("OK"), Type(pick.Item2))
+        Next
+        Dim written = Fem(f)
+        Dim records = Constraints(written)
+        Check(records.Length = 15 AndAlso records.All(Function(r) r.EndsWith(",1,0.5,1,-0.125")), String.Join(" | ", records))
+        records = Loads(written)
+        Check(records.Length = 15 AndAlso records.All(Function(r) r.EndsWith(",3,4")), String.Join(" | ", records))
+    End Sub
+
+    Public Sub NonNumericValuesSetNothing()
+        Dim f = Meshed()
+        For Each pick In {("X方向変位拘束ToolStripMenuItem", {"x"}, "数値が不正です"),
+                          ("Xy方向変位同時拘束ToolStripMenuItem", {"0", "y"}, "いずれかの数値が不正です"),
+                          ("Y方向荷重ToolStripMenuItem", {"y"}, "数値が不正です"),
+                          ("Xy方向荷重ToolStripMenuItem", {"x", "0"}, "いずれかの数値が不正です")}
+            Click(f, pick.Item1)
+            SelectAll(f, {Press("OK")}.Concat(pick.Item2.Select(Function(v) Type(v))).ToArray())
+            Check(Seen.Last() = pick.Item3, String.Join(" | ", Seen))
+        Next
+        Dim header = Fem(f)(0)
+        Check(header(3) = "0" AndAlso header(4) = "0", String.Join(",", header))
+    End Sub
+
+    Public Sub ClearConstraints()
+        Dim f = Meshed()
+        Click(f, "Xy方向変位同時拘束ToolStripMenuItem")
+        SelectAll(f, Press("OK"), Type("1"), Type("2"))
+        Click(f, "変位拘束全解除ToolStripMenuItem")
+        Dim written = Fem(f)
+        Check(written(0)(3) = "0" AndAlso Not Has(Shot(Drawing(f)), AddressOf Red), String.Join(",", written(0)))
+    End Sub
+
+    Public Sub LoadsReachFemFileAndClear()
+        Dim f = Meshed()
+        Click(f, "Xy方向荷重ToolStripMenuItem")
+        SelectAll(f, Press("OK"), Type("10"), Type("-5"))
+        Check(Has(Shot(Drawing(f)), AddressOf Blue), "no load arrows")
+        Dim records = Loads(Fem(f))
+        Check(records.Length = 15 AndAlso records.All(Function(r) r.EndsWith(",10,-5")), String.Join(" | ", records))
+        Click(f, "荷重全解除ToolStripMenuItem")
+        Check(Fem(f)(0)(4) = "0" AndAlso Not Has(Shot(Drawing(f)), AddressOf Blue), "loads left")
+    End Sub
+
+    Public Sub ViewMenuTogglesDrawings()
+        Dim f = Meshed()
+        For Each name In {"節点番号要素番号ToolStripMenuItem", "境界条件ToolStripMenuItem"}
+            For Each checked In {True, False}
+                Click(f, name)
+                Check(Item(f, name).Checked = checked AndAlso Has(Shot(Drawing(f)), AddressOf Blue) = checked, name & " " & checked)
+            Next
+        Next
+    End Sub
+
+    Public Sub FemWritesModelAndStartsIsop41()
+        Dim written = Fem(Meshed())
+        Check(String.Join(",", written(0)) = "15,1,8,0,0", String.Join(",", written(0)))
+        Dim points = written.Skip(1).Take(15).Select(Function(r) Double.Parse(r(1)) & ":" & Double.Parse(r(2))).ToList()
+        Check(points.Distinct().Count() = 15 AndAlso points.Contains("20:10") AndAlso points.Contains("5:5"), String.Join(" ", points))
+        Check(String.Join(",", written(16)) = "1,210000,0.3,1", String.Join(",", written(16)))
+        Dim elements = written.Skip(17).Take(8).ToList()
+        Check(elements.All(Function(e) e.Length = 6 AndAlso e.Skip(1).Take(4).Distinct().Count() = 4 AndAlso e(5) = "1"), "elements")
+        Check(written.Length = 26 AndAlso String.Join(",", written(25)) = "2D FEM analysis by isop41", written.Length.ToString())
+    End Sub
+
+    Public Sub FemRefusesOverTrialLimitOrWithoutIsop41()
+        File.Delete(FemFile)
+        Click(Meshed(8), "保存ToolStripMenuItem")
+        Check(Seen.Count = 1 AndAlso Seen(0).StartsWith("節点数が100を超えています。"), String.Join(" | ", Seen))
+        Check(Not File.Exists(FemFile), "written over the trial limit")
+        Dim isop41 = Path.Combine(Application.StartupPath, "isop41.exe")
+        File.Move(isop41, isop41 & ".away")
+        Try
+            Click(Meshed(), "保存ToolStripMenuItem")
+        Finally
+            File.Move(isop41 & ".away", isop41)
+        End Try
+        Check(Seen.SequenceEqual({"isop41.exeが見つかりません。"}), String.Join(" | ", Seen))
+    End Sub
+
+    Public Sub VersionMessage()
+        Click(Shown(), "VersionToolStripMenuItem")
+        Check(Seen.Count = 1 AndAlso Seen(0).Contains("Ver.4 (2026.01)"), String.Join(" | ", Seen))
+    End Sub
+
+    Public Sub WrongLicenceKeyKeepsTrial()
+        Dim f = Meshed(8)
+        Click(f, "ライセンス認証ToolStripMenuItem", Type("wrong"))
+        Check(Seen.SequenceEqual({"ライセンスキーを入力してください。", "パスワードが正しくありません。"}), String.Join(" | ", Seen))
+        Click(f, "ライセンス認証ToolStripMenuItem", Type(""))
+        Check(Seen.SequenceEqual({"ライセンスキーを入力してください。"}), String.Join(" | ", Seen))
+        Click(f, "保存ToolStripMenuItem")
+        Check(Seen.Count = 1 AndAlso Seen(0).StartsWith("節点数が100を超えています。"), String.Join(" | ", Seen))
     End Sub
 End Module

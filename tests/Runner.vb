@@ -5,10 +5,13 @@ Module Runner
     <STAThread>
     Function Main(args As String()) As Integer
         If args.Length > 0 AndAlso args(0) = "quit" Then Return GridTests.QuitChild()
+        ' An exception in an event handler fails the test that caused it instead of opening a dialog.
+        Application.SetUnhandledExceptionMode(UnhandledExceptionMode.ThrowException)
         Dim passed = 0, failed = 0
         For Each t In {GetType(GridTests), GetType(PasswordTests)}
             For Each m In t.GetMethods(BindingFlags.Public Or BindingFlags.Static Or BindingFlags.DeclaredOnly)
                 If m.ReturnType IsNot GetType(Void) OrElse m.GetParameters().Length > 0 Then Continue For
+                Dim running = GridTests.Isop41Processes()
                 Try
                     m.Invoke(Nothing, Nothing)
                     passed += 1
@@ -17,6 +20,7 @@ Module Runner
                     failed += 1
                     Console.WriteLine("FAIL " & m.Name & ": " & ex.InnerException.ToString())
                 Finally
+                    GridTests.EndIsop41(running)
                     For Each f In Application.OpenForms.Cast(Of Form)().ToList()
                         f.Dispose()
                     Next

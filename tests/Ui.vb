@@ -6,6 +6,7 @@ Module Ui
     Public Seen As New List(Of String)
     Private ReadOnly answers As New Queue(Of Action(Of Form))
     Private ReadOnly handled As New HashSet(Of Form)
+    Private misfit As String
     Private WithEvents DialogTimer As New Timer With {.Interval = 50}
 
     ''' <summary>
@@ -15,6 +16,7 @@ Module Ui
     Sub Answering(action As Action, ParamArray replies As Action(Of Form)())
         Seen.Clear()
         answers.Clear()
+        misfit = Nothing
         For Each r In replies
             answers.Enqueue(r)
         Next
@@ -26,6 +28,7 @@ Module Ui
         Finally
             DialogTimer.Stop()
         End Try
+        Check(misfit Is Nothing, misfit)
         Check(answers.Count = 0, "dialogs never shown: " & answers.Count & "; seen: " & String.Join(" | ", Seen))
     End Sub
 
@@ -40,11 +43,17 @@ Module Ui
                 Dim field = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                 Seen.Add(If(field IsNot Nothing, CStr(field.GetValue(f)),
                             String.Join(" ", f.Controls.OfType(Of Label)().Select(Function(l) l.Text))))
-                If answers.Count > 0 Then
-                    answers.Dequeue()(f)
-                Else
-                    f.Controls.OfType(Of Button)().First().PerformClick()
-                End If
+                ' Answered after this tick, so that a dialog the answer opens gets ticks of its own. A
+                ' dialog the answer does not fit is closed, and the test fails.
+                Dim answer = If(answers.Count > 0, answers.Dequeue(), Sub(d As Form) d.Controls.OfType(Of Button)().First().PerformClick())
+                f.BeginInvoke(Sub()
+                                  Try
+                                      answer(f)
+                                  Catch ex As Exception
+                                      misfit = "no answer fits """ & Seen.Last() & """"
+                                      f.Close()
+                                  End Try
+                              End Sub)
                 Exit For
             End If
         Next
