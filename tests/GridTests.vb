@@ -74,13 +74,7 @@ Module GridTests
     End Function
 
     Public Sub StartShowsMenusAndTabs()
-        Using p = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(Application.StartupPath, "grid4v41.exe") & """") With {.UseShellExecute = False})
-            Try
-                Check(Pump(Function() Windows("^Grid4v41$"), 30000), "grid4v41.exe opened no main window")
-            Finally
-                p.Kill()
-            End Try
-        End Using
+        StartsWindow("grid4v41.exe", "^Grid4v41$")
         Dim f = Shown()
         Check(String.Join(",", f.MainMenuStrip.Items.Cast(Of ToolStripItem)().Select(Function(i) i.Text)) =
               "ファイル(F),メッシュ(M),変位拘束(C),荷重(L),表示(D),FEM,Ver表示(O)", "menu")

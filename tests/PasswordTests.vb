@@ -3,13 +3,7 @@ Imports isop41
 ' The job of isop41: its password window.
 Module PasswordTests
     Public Sub StartRefusesWrongOrEmptyPassword()
-        Using p = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(Application.StartupPath, "isop41.exe") & """") With {.UseShellExecute = False})
-            Try
-                Check(Pump(Function() Windows("^password"), 30000), "isop41.exe opened no password window")
-            Finally
-                p.Kill()
-            End Try
-        End Using
+        StartsWindow("isop41.exe", "^password")
         Dim f As New Form2()
         f.Show()
         For Each password In {"wrong", ""}

@@ -126,12 +126,24 @@ Module Ui
     End Sub
 
     ''' <summary>Whether an X window whose title matches the pattern is open.</summary>
-    Function Windows(pattern As String) As Boolean
-        Dim info As New ProcessStartInfo("xdotool", "search --name " & pattern) With {.UseShellExecute = False, .RedirectStandardOutput = True}
-        Using p = Process.Start(info)
-            Return p.StandardOutput.ReadToEnd().Trim() <> ""
+    ''' <summary>
+    ''' Starts the program exe of the test folder under Mono, checks that it opens a window whose
+    ''' title matches the pattern, and ends it.
+    ''' </summary>
+    Sub StartsWindow(exe As String, pattern As String)
+        Dim search As New ProcessStartInfo("xdotool", "search --name " & pattern) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using p = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(Application.StartupPath, exe) & """") With {.UseShellExecute = False})
+            Try
+                Check(Pump(Function()
+                               Using xdotool = Process.Start(search)
+                                   Return xdotool.StandardOutput.ReadToEnd().Trim() <> ""
+                               End Using
+                           End Function, 30000), exe & " opened no window " & pattern)
+            Finally
+                p.Kill()
+            End Try
         End Using
-    End Function
+    End Sub
 
     ''' <summary>Screen position of a point given in the control's client pixels.</summary>
     Function At(c As Control, x As Integer, y As Integer) As String
