@@ -61,8 +61,9 @@ Module GridTests
         Return Find(Of StatusStrip)(f, "StatusStrip1").Items(0).Text.Trim()
     End Function
 
-    Function Cells(grid As DataGridView) As String
-        Return String.Join("; ", grid.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).
+    ''' <summary>The rows of the form's grid of that name, cells joined by commas and rows by "; ".</summary>
+    Function Cells(form As Form, name As String) As String
+        Return String.Join("; ", Find(Of DataGridView)(form, name).Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).
                            Select(Function(r) String.Join(",", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) c.Value))))
     End Function
 
@@ -86,15 +87,16 @@ Module GridTests
 
     Public Sub OpenFillsGridsAndDrawsRegions()
         Dim f = Opened()
-        Check(Cells(Find(Of DataGridView)(f, "dgvBasic")) = "2,13,1", Cells(Find(Of DataGridView)(f, "dgvBasic")))
-        Dim nodes = Cells(Find(Of DataGridView)(f, "dgvNodes"))
+        Check(Cells(f, "dgvBasic") = "2,13,1", Cells(f, "dgvBasic"))
+        Dim nodes = Cells(f, "dgvNodes")
         Check(nodes.StartsWith("1,0,0; 2,5,0;") AndAlso nodes.EndsWith("; 13,15,10"), nodes)
-        Check(Cells(Find(Of DataGridView)(f, "dgvRegionConn")) = "1,0,2,0,0; 2,0,0,0,1", Cells(Find(Of DataGridView)(f, "dgvRegionConn")))
-        Check(Cells(Find(Of DataGridView)(f, "dgvRegion")) = "1,1,3,3,1,2,3,4,5,6,7,8; 2,1,3,3,3,9,10,11,12,13,5,4", Cells(Find(Of DataGridView)(f, "dgvRegion")))
-        Check(Cells(Find(Of DataGridView)(f, "dgvMaterial")) = "1,210000,0.3,1", Cells(Find(Of DataGridView)(f, "dgvMaterial")))
-        Dim drawn = Ink(Shot(Find(Of PictureBox)(f, "PictureBox1")))
+        Check(Cells(f, "dgvRegionConn") = "1,0,2,0,0; 2,0,0,0,1", Cells(f, "dgvRegionConn"))
+        Check(Cells(f, "dgvRegion") = "1,1,3,3,1,2,3,4,5,6,7,8; 2,1,3,3,3,9,10,11,12,13,5,4", Cells(f, "dgvRegion"))
+        Check(Cells(f, "dgvMaterial") = "1,210000,0.3,1", Cells(f, "dgvMaterial"))
+        Dim drawn = Ink(Shot(Drawing(f)))
         Check(drawn.Width > 100 AndAlso drawn.Height > 50, "regions not drawn: " & drawn.ToString())
     End Sub
+
     Function Drawing(f As Form) As PictureBox
         Return Find(Of PictureBox)(f, "PictureBox1")
     End Function
@@ -142,16 +144,13 @@ Module GridTests
         Return File.ReadAllLines(FemFile).Select(Function(l) l.Split(","c).Select(Function(x) x.Trim()).Where(Function(x) x <> "").ToArray()).ToArray()
     End Function
 
-    ''' <summary>The constraint records of a written FEM file, as "node,x flag,x value,y flag,y value".</summary>
-    Function Constraints(fem As String()()) As String()
-        Dim h = fem(0).Select(Function(x) CInt(x)).ToArray()
-        Return fem.Skip(1 + h(0) + h(1) + h(2)).Take(h(3)).Select(Function(r) String.Join(",", r)).ToArray()
-    End Function
-
-    ''' <summary>The load records of a written FEM file, as "node,fx,fy".</summary>
-    Function Loads(fem As String()()) As String()
-        Dim h = fem(0).Select(Function(x) CInt(x)).ToArray()
-        Return fem.Skip(1 + h(0) + h(1) + h(2) + h(3)).Take(h(4)).Select(Function(r) String.Join(",", r)).ToArray()
+    ''' <summary>
+    ''' The records of one section of a written FEM file, each as its fields joined by commas. The
+    ''' header counts the sections: 0 nodes, 1 materials, 2 elements, 3 constraints, 4 loads.
+    ''' </summary>
+    Function Section(fem As String()(), number As Integer) As String()
+        Dim counts = fem(0).Select(Function(x) CInt(x)).ToArray()
+        Return fem.Skip(1 + counts.Take(number).Sum()).Take(counts(number)).Select(Function(r) String.Join(",", r)).ToArray()
     End Function
 
     Public Sub ConstraintValuesReachFemFile()
@@ -159,7 +158,7 @@ Module GridTests
         Click(f, "Xy方向変位同時拘束ToolStripMenuItem")
         SelectAll(f, Press("OK"), Type("0.25"), Type("0"))
         Check(Seen(0).StartsWith("選択された節点番号：") AndAlso Seen(0).Contains("15"), Seen(0))
-        Dim records = Constraints(Fem(f))
+        Dim records = Section(Fem(f), 3)
         Check(records.Length = 15 AndAlso records.All(Function(r) r.EndsWith(",1,0.25,1,0")), String.Join(" | ", records))
     End Sub
 
@@ -185,16 +184,11 @@ Module GridTests
         Dim f = Shown()
         Dim rows = String.Format(TwoRegions, n).Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) l.Split(","c)).ToArray()
         Find(Of DataGridView)(f, "dgvBasic").Rows.Add(rows(0).Skip(1).ToArray())
-        For Each r In rows.Skip(1).Take(13)
-            Find(Of DataGridView)(f, "dgvNodes").Rows.Add(r)
+        For Each part In {("dgvNodes", 1, 13), ("dgvRegionConn", 14, 2), ("dgvRegion", 16, 2), ("dgvMaterial", 18, 1)}
+            For Each r In rows.Skip(part.Item2).Take(part.Item3)
+                Find(Of DataGridView)(f, part.Item1).Rows.Add(r)
+            Next
         Next
-        For Each r In rows.Skip(14).Take(2)
-            Find(Of DataGridView)(f, "dgvRegionConn").Rows.Add(r)
-        Next
-        For Each r In rows.Skip(16).Take(2)
-            Find(Of DataGridView)(f, "dgvRegion").Rows.Add(r)
-        Next
-        Find(Of DataGridView)(f, "dgvMaterial").Rows.Add(rows(18))
         Return f
     End Function
 
@@ -228,7 +222,7 @@ Module GridTests
         Dim g = Shown()
         Click(g, "開くToolStripMenuItem", Choose(file))
         For Each grid In {"dgvBasic", "dgvNodes", "dgvRegionConn", "dgvRegion", "dgvMaterial"}
-            Check(Cells(Find(Of DataGridView)(g, grid)) = Cells(Find(Of DataGridView)(f, grid)), grid & ": " & Cells(Find(Of DataGridView)(g, grid)))
+            Check(Cells(g, grid) = Cells(f, grid), grid & ": " & Cells(g, grid))
         Next
     End Sub
 
@@ -264,12 +258,11 @@ Module GridTests
 
     Public Sub RenumberingNarrowsBandwidthAndKeepsElements()
         Dim written = Fem(Meshed(5))
-        Dim h = written(0).Select(Function(x) CInt(x)).ToArray()
-        Dim xy = written.Skip(1).Take(h(0)).ToDictionary(Function(r) CInt(r(0)), Function(r) New PointF(CSng(Double.Parse(r(1))), CSng(Double.Parse(r(2)))))
-        Dim elements = written.Skip(1 + h(0) + h(1)).Take(h(2)).Select(Function(r) r.Skip(1).Take(4).Select(Function(x) CInt(x)).ToArray()).ToList()
+        Dim xy = Section(written, 0).Select(Function(r) r.Split(","c)).ToDictionary(Function(r) CInt(r(0)), Function(r) New PointF(CSng(Double.Parse(r(1))), CSng(Double.Parse(r(2)))))
+        Dim elements = Section(written, 2).Select(Function(r) r.Split(","c).Skip(1).Take(4).Select(Function(x) CInt(x)).ToArray()).ToList()
         ' As generated, region 2's elements next to the shared edge span 25 node numbers.
         Dim width = elements.Max(Function(e) e.Max() - e.Min())
-        Check(h(0) = 45 AndAlso h(2) = 32 AndAlso width <= 12, "bandwidth " & width)
+        Check(xy.Count = 45 AndAlso elements.Count = 32 AndAlso width <= 12, "bandwidth " & width)
         ' Renumbered corners still name the corners of each 2.5 by 2.5 element, counter-clockwise.
         For Each e In elements
             Dim area = Enumerable.Range(0, 4).Sum(Function(i) xy(e(i)).X * xy(e((i + 1) Mod 4)).Y - xy(e((i + 1) Mod 4)).X * xy(e(i)).Y) / 2
@@ -295,7 +288,7 @@ Module GridTests
             grid.EndEdit()
         Next
         ' Rows run along the shared edge and reach region 2; columns do not.
-        Check(CStr(grid.Rows(1).Cells("NRows").Value) = "5" AndAlso CStr(grid.Rows(1).Cells("NCols").Value) = "3", Cells(grid))
+        Check(CStr(grid.Rows(1).Cells("NRows").Value) = "5" AndAlso CStr(grid.Rows(1).Cells("NCols").Value) = "3", Cells(f, "dgvRegion"))
         Click(f, "メッシュ分割ToolStripMenuItem")
         Check(Status(f) = "節点数=30 , 要素数=20", Status(f))
     End Sub
@@ -308,9 +301,9 @@ Module GridTests
             SelectAll(f, Press("OK"), Type(pick.Item2))
         Next
         Dim written = Fem(f)
-        Dim records = Constraints(written)
+        Dim records = Section(written, 3)
         Check(records.Length = 15 AndAlso records.All(Function(r) r.EndsWith(",1,0.5,1,-0.125")), String.Join(" | ", records))
-        records = Loads(written)
+        records = Section(written, 4)
         Check(records.Length = 15 AndAlso records.All(Function(r) r.EndsWith(",3,4")), String.Join(" | ", records))
     End Sub
 
@@ -342,7 +335,7 @@ Module GridTests
         Click(f, "Xy方向荷重ToolStripMenuItem")
         SelectAll(f, Press("OK"), Type("10"), Type("-5"))
         Check(Has(Shot(Drawing(f)), AddressOf Blue), "no load arrows")
-        Dim records = Loads(Fem(f))
+        Dim records = Section(Fem(f), 4)
         Check(records.Length = 15 AndAlso records.All(Function(r) r.EndsWith(",10,-5")), String.Join(" | ", records))
         Click(f, "荷重全解除ToolStripMenuItem")
         Check(Fem(f)(0)(4) = "0" AndAlso Not Has(Shot(Drawing(f)), AddressOf Blue), "loads left")

@@ -125,7 +125,6 @@ Module Ui
         Pump(500)
     End Sub
 
-    ''' <summary>Whether an X window whose title matches the pattern is open.</summary>
     ''' <summary>
     ''' Starts the program exe of the test folder under Mono, checks that it opens a window whose
     ''' title matches the pattern, and ends it.
