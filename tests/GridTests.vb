@@ -226,6 +226,31 @@ Module GridTests
         Next
     End Sub
 
+    Public Sub OpenAfterTypingKeepsTheFileRows()
+        Dim f = Shown()
+        ' Each grid is left as typing a row cell by cell with Tab leaves it: its current cell in its new row.
+        For Each entry In {("dgvBasic", "1,8,1"), ("dgvNodes", "1,0,0"), ("dgvRegionConn", "1,0,0,0,0"),
+                           ("dgvRegion", "1,1,3,3,1,2,3,4,5,6,7,8"), ("dgvMaterial", "1,210000,0.3,1")}
+            Dim grid = Find(Of DataGridView)(f, entry.Item1)
+            Find(Of TabControl)(f, "TabControl1").SelectedTab = CType(grid.Parent, TabPage)
+            Dim row = grid.NewRowIndex
+            For Each cell In entry.Item2.Split(","c).Select(Function(value, column) (value, column))
+                grid.CurrentCell = grid.Rows(row).Cells(cell.column)
+                grid.BeginEdit(True)
+                grid.EditingControl.Text = cell.value
+                grid.EndEdit()
+            Next
+            grid.CurrentCell = grid.Rows(grid.NewRowIndex).Cells(0)
+        Next
+        Click(f, "開くToolStripMenuItem", Choose(Csv("model.csv", String.Format(TwoRegions, 3))))
+        Dim g = Opened()
+        For Each grid In {"dgvBasic", "dgvNodes", "dgvRegionConn", "dgvRegion", "dgvMaterial"}
+            Check(Cells(f, grid) = Cells(g, grid), grid & ": " & Cells(f, grid))
+        Next
+        Click(f, "メッシュ分割ToolStripMenuItem")
+        Check(Status(f) = "節点数=15 , 要素数=8", Status(f))
+    End Sub
+
     Public Sub QuitEndsTheProgram()
         Dim info As New ProcessStartInfo("mono", """" & Path.Combine(Application.StartupPath, "Tests.exe") & """ quit") With {.UseShellExecute = False, .RedirectStandardOutput = True}
         Using p = Process.Start(info)

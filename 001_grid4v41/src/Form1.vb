@@ -536,6 +536,7 @@ Public Class Form1
 
             With dgvBasic
                 .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
+                .CurrentCell = Nothing
                 dgvBasic.Columns.Clear()
                 dgvBasic.Columns.Add("ColRegion", "領域数")
                 dgvBasic.Columns.Add("ColNodes", "節点数")
@@ -550,6 +551,7 @@ Public Class Form1
 
             With dgvNodes
                 .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
+                .CurrentCell = Nothing
                 .Columns.Clear()
                 .Columns.Add("NodeNo", "節点番号")
                 .Columns.Add("X", "X座標")
@@ -575,6 +577,7 @@ Public Class Form1
 
             With dgvRegionConn
                 .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
+                .CurrentCell = Nothing
                 .Columns.Clear()
                 .Columns.Add("RegionNo", "領域番号")
                 .Columns.Add("Bottom", "辺1")
@@ -603,6 +606,7 @@ Public Class Form1
 
             '' 領域分割データ dgvRegion
             With dgvRegion
+                .CurrentCell = Nothing
                 .Columns.Clear()
                 .Columns.Add("RegionNo", "領域番号")
                 .Columns.Add("MaterialNo", "材料番号")
@@ -649,6 +653,7 @@ Public Class Form1
             ''材料データ dgvMaterial
             With dgvMaterial
                 .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
+                .CurrentCell = Nothing
                 .Columns.Clear()
                 .Columns.Add("MaterialNo", "材料番号")
                 .Columns.Add("縦弾性係数", "縦弾性係数")
