@@ -47,9 +47,13 @@ Module GridTests
     ''' <summary>A main window with the two-region model, n points an edge, opened through ファイル > 開く.</summary>
     Function Opened(Optional n As Integer = 3) As Form1
         Dim f = Shown()
-        Click(f, "開くToolStripMenuItem", Choose(Csv("model.csv", String.Format(TwoRegions, n))))
+        Open(f, n)
         Return f
     End Function
+
+    Sub Open(f As Form1, Optional n As Integer = 3)
+        Click(f, "開くToolStripMenuItem", Choose(Csv("model.csv", String.Format(TwoRegions, n))))
+    End Sub
 
     Function Meshed(Optional n As Integer = 3) As Form1
         Dim f = Opened(n)
@@ -66,6 +70,22 @@ Module GridTests
         Return String.Join("; ", Find(Of DataGridView)(form, name).Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).
                            Select(Function(r) String.Join(",", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) c.Value))))
     End Function
+
+    ''' <summary>Checks that the five data grids of form hold the same rows as those of other.</summary>
+    Sub SameGrids(form As Form, other As Form)
+        For Each grid In {"dgvBasic", "dgvNodes", "dgvRegionConn", "dgvRegion", "dgvMaterial"}
+            Check(Cells(form, grid) = Cells(other, grid), grid & ": " & Cells(form, grid))
+        Next
+    End Sub
+
+    ''' <summary>Types text into the cell as a user does: makes it current, edits it and ends the edit.</summary>
+    Sub Enter(cell As DataGridViewCell, text As String)
+        Dim grid = cell.DataGridView
+        grid.CurrentCell = cell
+        grid.BeginEdit(True)
+        grid.EditingControl.Text = text
+        grid.EndEdit()
+    End Sub
 
     ''' <summary>The child process of the 終了 test: clicks 終了, which should end the process.</summary>
     Public Function QuitChild() As Integer
@@ -221,9 +241,7 @@ Module GridTests
         Check(Seen.Last() = "すべてのデータをまとめて CSV に出力しました。", String.Join(" | ", Seen))
         Dim g = Shown()
         Click(g, "開くToolStripMenuItem", Choose(file))
-        For Each grid In {"dgvBasic", "dgvNodes", "dgvRegionConn", "dgvRegion", "dgvMaterial"}
-            Check(Cells(g, grid) = Cells(f, grid), grid & ": " & Cells(g, grid))
-        Next
+        SameGrids(g, f)
     End Sub
 
     Public Sub OpenAfterTypingKeepsTheFileRows()
@@ -235,18 +253,12 @@ Module GridTests
             Find(Of TabControl)(f, "TabControl1").SelectedTab = CType(grid.Parent, TabPage)
             Dim row = grid.NewRowIndex
             For Each cell In entry.Item2.Split(","c).Select(Function(value, column) (value, column))
-                grid.CurrentCell = grid.Rows(row).Cells(cell.column)
-                grid.BeginEdit(True)
-                grid.EditingControl.Text = cell.value
-                grid.EndEdit()
+                Enter(grid.Rows(row).Cells(cell.column), cell.value)
             Next
             grid.CurrentCell = grid.Rows(grid.NewRowIndex).Cells(0)
         Next
-        Click(f, "開くToolStripMenuItem", Choose(Csv("model.csv", String.Format(TwoRegions, 3))))
-        Dim g = Opened()
-        For Each grid In {"dgvBasic", "dgvNodes", "dgvRegionConn", "dgvRegion", "dgvMaterial"}
-            Check(Cells(f, grid) = Cells(g, grid), grid & ": " & Cells(f, grid))
-        Next
+        Open(f)
+        SameGrids(f, Opened())
         Click(f, "メッシュ分割ToolStripMenuItem")
         Check(Status(f) = "節点数=15 , 要素数=8", Status(f))
     End Sub
@@ -306,12 +318,8 @@ Module GridTests
     Public Sub EditedDivisionsCarryAcrossSharedEdges()
         Dim f = Opened()
         Dim grid = Find(Of DataGridView)(f, "dgvRegion")
-        For Each edit In {("NRows", "5"), ("NCols", "4")}
-            grid.CurrentCell = grid.Rows(0).Cells(edit.Item1)
-            grid.BeginEdit(True)
-            grid.EditingControl.Text = edit.Item2
-            grid.EndEdit()
-        Next
+        Enter(grid.Rows(0).Cells("NRows"), "5")
+        Enter(grid.Rows(0).Cells("NCols"), "4")
         ' Rows run along the shared edge and reach region 2; columns do not.
         Check(CStr(grid.Rows(1).Cells("NRows").Value) = "5" AndAlso CStr(grid.Rows(1).Cells("NCols").Value) = "3", Cells(f, "dgvRegion"))
         Click(f, "メッシュ分割ToolStripMenuItem")
