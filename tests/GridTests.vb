@@ -87,8 +87,34 @@ Module GridTests
         grid.EndEdit()
     End Sub
 
-    ''' <summary>The child process of the 終了 test: clicks 終了, which should end the process.</summary>
-    Public Function QuitChild() As Integer
+    ''' <summary>
+    ''' The child process of the 終了 test: clicks 終了, which should end the process, or with cut
+    ''' types into a cell and presses Ctrl+X, which should cut the text and end nothing.
+    ''' </summary>
+    Public Function QuitChild(cut As Boolean) As Integer
+        If cut Then
+            ' Shortcut keys are handled by the loop of Application.Run, not by Pump, so a timer sends
+            ' the keys without pumping and looks at the cell a tick later.
+            Dim f As New Form1()
+            Dim grid = Find(Of DataGridView)(f, "dgvBasic")
+            Dim tick = 0
+            Dim t As New Timer With {.Interval = 1000}
+            AddHandler t.Tick, Sub()
+                                   tick += 1
+                                   If tick = 1 Then
+                                       Dim cell = grid.GetCellDisplayRectangle(0, 0, False)
+                                       Process.Start("xdotool", "mousemove " & At(grid, cell.X + cell.Width \ 2, cell.Y + cell.Height \ 2) & " click 1 type 12").WaitForExit()
+                                   ElseIf tick = 2 Then
+                                       Process.Start("xdotool", "key ctrl+a ctrl+x").WaitForExit()
+                                   Else
+                                       Console.WriteLine("still running [" & CStr(grid.Rows(0).Cells(0).EditedFormattedValue) & "]")
+                                       f.Close()
+                                   End If
+                               End Sub
+            t.Start()
+            Application.Run(f)
+            Return 3
+        End If
         Click(Shown(), "終了ToolStripMenuItem")
         Console.WriteLine("still running")
         Return 3
@@ -264,12 +290,14 @@ Module GridTests
     End Sub
 
     Public Sub QuitEndsTheProgram()
-        Dim info As New ProcessStartInfo("mono", """" & Path.Combine(Application.StartupPath, "Tests.exe") & """ quit") With {.UseShellExecute = False, .RedirectStandardOutput = True}
-        Using p = Process.Start(info)
-            Dim output = p.StandardOutput.ReadToEndAsync()
-            Check(p.WaitForExit(60000), "終了 did not end the program")
-            Check(Not output.Result.Contains("still running") AndAlso p.ExitCode = 0, output.Result)
-        End Using
+        For Each run In {("quit", "", 0), ("cut", "still running []", 3)}
+            Dim info As New ProcessStartInfo("mono", """" & Path.Combine(Application.StartupPath, "Tests.exe") & """ " & run.Item1) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+            Using p = Process.Start(info)
+                Dim output = p.StandardOutput.ReadToEndAsync()
+                Check(p.WaitForExit(60000), run.Item1 & ": the program did not end")
+                Check(output.Result.Trim() = run.Item2 AndAlso p.ExitCode = run.Item3, run.Item1 & ": " & output.Result)
+            End Using
+        Next
     End Sub
 
     Public Sub MeshFromTypedGrids()

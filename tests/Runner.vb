@@ -4,7 +4,7 @@ Imports System.Reflection
 Module Runner
     <STAThread>
     Function Main(args As String()) As Integer
-        If args.Length > 0 AndAlso args(0) = "quit" Then Return GridTests.QuitChild()
+        If args.Length > 0 Then Return GridTests.QuitChild(args(0) = "cut")
         ' An exception in an event handler fails the test that caused it instead of opening a dialog.
         Application.SetUnhandledExceptionMode(UnhandledExceptionMode.ThrowException)
         Dim passed = 0, failed = 0

@@ -472,6 +472,13 @@ Public Class Form1
         'VB終了
         End
     End Sub
+    ''' <summary>
+    ''' Ctrl+X in a cell being edited cuts its text; elsewhere it is 終了's shortcut.
+    ''' </summary>
+    Protected Overrides Function ProcessCmdKey(ByRef msg As Message, keyData As Keys) As Boolean
+        If keyData = 終了ToolStripMenuItem.ShortcutKeys AndAlso TypeOf ActiveControl Is DataGridViewTextBoxEditingControl Then Return False
+        Return MyBase.ProcessCmdKey(msg, keyData)
+    End Function
 
     Private Sub 開くToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 開くToolStripMenuItem.Click
         Fileflag = True
