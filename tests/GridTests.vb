@@ -393,13 +393,21 @@ Module GridTests
 
     Public Sub LoadsReachFemFileAndClear()
         Dim f = Meshed()
+        Dim mesh = Ink(Shot(Drawing(f)))
         Click(f, "Xy方向荷重ToolStripMenuItem")
         SelectAll(f, Press("OK"), Type("10"), Type("-5"))
         Check(Has(Shot(Drawing(f)), AddressOf Blue), "no load arrows")
         Dim records = Section(Fem(f), 4)
         Check(records.Length = 15 AndAlso records.All(Function(r) r.EndsWith(",10,-5")), String.Join(" | ", records))
+        ' Loads entered as 0 on the three nodes of the left edge leave the other twelve written.
+        Click(f, "Xy方向荷重ToolStripMenuItem")
+        Answering(Sub() Drag(Drawing(f), 3, mesh.X - 10, mesh.Y - 10, mesh.X + 10, mesh.Bottom + 10), Press("OK"), Type("0"), Type("0"))
+        records = Section(Fem(f), 4)
+        Check(records.Length = 12 AndAlso records.All(Function(r) r.EndsWith(",10,-5")), String.Join(" | ", records))
         Click(f, "荷重全解除ToolStripMenuItem")
         Check(Fem(f)(0)(4) = "0" AndAlso Not Has(Shot(Drawing(f)), AddressOf Blue), "loads left")
+        ' Over 15000 nodes, twice the node count passes the size of the load node list.
+        Click(Meshed(88), "荷重全解除ToolStripMenuItem")
     End Sub
 
     Public Sub ViewMenuTogglesDrawings()

@@ -382,16 +382,18 @@ Public Class Form1
 
         ' 荷重節点数の再集約
         nf = 0
-        ' nf counts nodes whose x or y load is nonzero.
+        ' nf counts nodes whose x or y load is nonzero, and iload(1 to nf) lists them.
         Dim countedLoadNodes(np) As Boolean
         For i = 1 To np
             If tf(2 * i - 1) <> 0 OrElse tf(2 * i) <> 0 Then
                 If Not countedLoadNodes(i) Then
                     nf += 1
+                    iload(nf) = i
                     countedLoadNodes(i) = True
                 End If
             End If
         Next
+        nload = nf
 
         ' 変位拘束節点
         ' 境界節点のリストを再集約
@@ -418,7 +420,7 @@ Public Class Form1
         ' 境界節点のリストを再集約
         ' 1. tf から nload と iload を再構成（重複防止）
         For Each nodeNo In selectedNodes
-            ' iload grows the same way, for selected nodes with a nonzero load.
+            ' iload was rebuilt from tf above, so every selected node with a nonzero load is found.
             If tf(2 * nodeNo - 1) <> 0 OrElse tf(2 * nodeNo) <> 0 Then
                 Dim exists As Boolean = False
                 For i = 1 To nload
@@ -1492,8 +1494,9 @@ Public Class Form1
     End Sub
     Private Sub 荷重全解除ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 荷重全解除ToolStripMenuItem.Click
         '荷重の解除
-        For i As Integer = 1 To 2 * np
-            tf(i) = 0
+        For i As Integer = 1 To np
+            tf(2 * i - 1) = 0
+            tf(2 * i) = 0
             iload(i) = 0
         Next
         nf = 0 : nload = 0
