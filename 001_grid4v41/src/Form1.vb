@@ -943,7 +943,7 @@ Public Class Form1
             If YP(i) < yrmin Then yrmin = YP(i)
         Next
         '図形の大きさ
-        maxd = Math.Abs(xrmax - yrmax)
+        maxd = Math.Abs(xrmax - xrmin)
         If Math.Abs(yrmax - yrmin) > maxd Then maxd = Math.Abs(yrmax - yrmin)
         If maxd = 0 Then
             MessageBox.Show("図形の大きさがゼロです．プログラムを終了します．")
