@@ -1118,6 +1118,7 @@ Public Class Form1
             ' The region label is placed at the average of its eight boundary points.
             g.DrawString("(" & inrg.ToString() & ")", font, brush, (xint) / 8, (yint) / 8)
         Next
+        font.Dispose() : brush.Dispose() : circlePen.Dispose() : thickPen.Dispose()
     End Sub
     Private Sub メッシュ分割ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles メッシュ分割ToolStripMenuItem.Click
         ' ▼▼ DGV編集を先に「確定」させるおまじない ▼▼
@@ -1267,6 +1268,9 @@ Public Class Form1
             g.DrawPolygon(Pens.Black, pts)
 
         Next
+        For i As Integer = 1 To maxNo
+            brushes(i).Dispose()
+        Next
 
         ' -----------------------------
         ' 節点拘束（変形なし）描画
@@ -1353,7 +1357,7 @@ Public Class Form1
         ' 描画を直接ではなくステータスバーに表示
         Dim statusText As String = Space(140) & "節点数=" & np.ToString() & " , " & "要素数=" & ne.ToString()
         ToolStripStatusLabel1.Text = statusText
-
+        thickPen.Dispose() : font.Dispose() : brush.Dispose()
     End Sub
     Private Sub ShowMeshInfoOnPictureBox(g As Graphics)
         ' 表示内容を定義
@@ -1403,6 +1407,7 @@ Public Class Form1
                 End If
             Next
         End With
+        font.Dispose() : font6.Dispose() : font4.Dispose()
     End Sub
     Private Sub ElementNumberDraw(g As Graphics)
         ' 要素数の表示
@@ -1439,6 +1444,7 @@ Public Class Form1
             End If
 
         Next k1
+        font.Dispose() : font6.Dispose() : font4.Dispose()
     End Sub
     Private Sub メッシュ分割節点番号表示ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles メッシュ分割節点番号表示ToolStripMenuItem.Click
         ' ▼▼ DGV編集を先に「確定」させるおまじない ▼▼
