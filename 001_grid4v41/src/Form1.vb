@@ -532,159 +532,162 @@ Public Class Form1
             Dim filePath As String = fd.FileName
             ' ファイルの読み込み
             FileOpen(1, filePath, OpenMode.Input)
+            Try
 
-            Dim text As String = ""
-            ' The title is read as one field, so it must contain no comma.
-            Input(1, text)
+                Dim text As String = ""
+                ' The title is read as one field, so it must contain no comma.
+                Input(1, text)
 
-            '領域数
-            Dim region_no As Integer
-            Input(1, region_no) '領域数
-            Input(1, INBP) '節点数
-            Input(1, nm) '材料数
+                '領域数
+                Dim region_no As Integer
+                Input(1, region_no) '領域数
+                Input(1, INBP) '節点数
+                Input(1, nm) '材料数
 
-            With dgvBasic
-                .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
-                .CurrentCell = Nothing
-                dgvBasic.Columns.Clear()
-                dgvBasic.Columns.Add("ColRegion", "領域数")
-                dgvBasic.Columns.Add("ColNodes", "節点数")
-                dgvBasic.Columns.Add("ColMaterial", "材料数")
-                dgvBasic.Rows.Clear()
-                .Columns("ColRegion").Width = 70
-                .Columns("ColNodes").Width = 70
-                .Columns("ColMaterial").Width = 50
-            End With
+                With dgvBasic
+                    .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
+                    .CurrentCell = Nothing
+                    dgvBasic.Columns.Clear()
+                    dgvBasic.Columns.Add("ColRegion", "領域数")
+                    dgvBasic.Columns.Add("ColNodes", "節点数")
+                    dgvBasic.Columns.Add("ColMaterial", "材料数")
+                    dgvBasic.Rows.Clear()
+                    .Columns("ColRegion").Width = 70
+                    .Columns("ColNodes").Width = 70
+                    .Columns("ColMaterial").Width = 50
+                End With
 
-            dgvBasic.Rows.Add(region_no, INBP, nm)
+                dgvBasic.Rows.Add(region_no, INBP, nm)
 
-            With dgvNodes
-                .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
-                .CurrentCell = Nothing
-                .Columns.Clear()
-                .Columns.Add("NodeNo", "節点番号")
-                .Columns.Add("X", "X座標")
-                .Columns.Add("Y", "Y座標")
-                .Rows.Clear()
-                .Columns("NodeNo").Width = 60
-                .Columns("X").Width = 55
-                .Columns("Y").Width = 55
-            End With
-            INRG1 = region_no
-            For i = 1 To INBP
-                Input(1, node) '  粗節点番号
-                Input(1, XP(i)) : Input(1, YP(i)) '  粗節点座標
-                dgvNodes.Rows.Add(i, XP(i), YP(i))
-                ' Node numbers must run 1 to INBP in file order. The row is already added to the
-                ' grid when a mismatch aborts the read.
-                If i <> node Then
-                    MsgBox("データエラー  （粗節点番号） ")
+                With dgvNodes
+                    .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
+                    .CurrentCell = Nothing
+                    .Columns.Clear()
+                    .Columns.Add("NodeNo", "節点番号")
+                    .Columns.Add("X", "X座標")
+                    .Columns.Add("Y", "Y座標")
+                    .Rows.Clear()
+                    .Columns("NodeNo").Width = 60
+                    .Columns("X").Width = 55
+                    .Columns("Y").Width = 55
+                End With
+                INRG1 = region_no
+                For i = 1 To INBP
+                    Input(1, node) '  粗節点番号
+                    Input(1, XP(i)) : Input(1, YP(i)) '  粗節点座標
+                    dgvNodes.Rows.Add(i, XP(i), YP(i))
+                    ' Node numbers must run 1 to INBP in file order. The row is already added to the
+                    ' grid when a mismatch aborts the read.
+                    If i <> node Then
+                        MsgBox("データエラー  （粗節点番号） ")
+                        FileClose(1)
+                        Exit Sub
+                    End If
+                Next i
+
+                With dgvRegionConn
+                    .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
+                    .CurrentCell = Nothing
+                    .Columns.Clear()
+                    .Columns.Add("RegionNo", "領域番号")
+                    .Columns.Add("Bottom", "辺1")
+                    .Columns.Add("Right", "辺2")
+                    .Columns.Add("Top", "辺3")
+                    .Columns.Add("Left", "辺4")
+                    .Rows.Clear()
+                    .Columns("RegionNo").Width = 70
+                    .Columns("Bottom").Width = 50
+                    .Columns("Right").Width = 50
+                    .Columns("Top").Width = 50
+                    .Columns("Left").Width = 50
+                End With
+
+                For i = 1 To region_no
+                    ' Connection rows are stored under the region number read, so region numbers must
+                    ' lie within 1 to 600.
+                    Input(1, element) : Input(1, jt1(element, 1)) : Input(1, jt1(element, 2))
+                    Input(1, jt1(element, 3)) : Input(1, jt1(element, 4))
+                Next i
+                For i = 1 To INRG1
+                    dgvRegionConn.Rows.Add(i, jt1(i, 1), jt1(i, 2), jt1(i, 3), jt1(i, 4))
+                Next
+                ne = 0
+                np = 0
+
+                '' 領域分割データ dgvRegion
+                With dgvRegion
+                    .CurrentCell = Nothing
+                    .Columns.Clear()
+                    .Columns.Add("RegionNo", "領域番号")
+                    .Columns.Add("MaterialNo", "材料番号")
+                    .Columns.Add("NRows", "行数")
+                    .Columns.Add("NCols", "列数")
+                    For j = 1 To 8
+                        .Columns.Add("Ndn" & j, "Ndn" & j)
+                    Next
+                    .Rows.Clear()
+                    .Columns("RegionNo").Width = 60
+                    .Columns("MaterialNo").Width = 60
+                    .Columns("NRows").Width = 50
+                    .Columns("NCols").Width = 50
+                    .Columns("Ndn1").Width = 50
+                    .Columns("Ndn2").Width = 50
+                    .Columns("Ndn3").Width = 50
+                    .Columns("Ndn4").Width = 50
+                    .Columns("Ndn5").Width = 50
+                    .Columns("Ndn6").Width = 50
+                    .Columns("Ndn7").Width = 50
+                    .Columns("Ndn8").Width = 50
+                End With
+                For i = 1 To region_no
+                    Input(1, element) ''粗要素番号
+                    Input(1, matNo) ''材料番号
+                    Input(1, nrow(i)) '行列数
+                    Input(1, ncol(i))
+                    Input(1, mel(1)) : Input(1, mel(2)) : Input(1, mel(3)) : Input(1, mel(4))
+                    Input(1, mel(5)) : Input(1, mel(6)) : Input(1, mel(7)) : Input(1, mel(8))
+                    matnoArr(i) = matNo
+                    dgvRegion.Rows.Add(element, matNo, nrow(i), ncol(i), mel(1), mel(2), mel(3), mel(4), mel(5), mel(6), mel(7), mel(8))
+                    For j = 1 To 8
+                        ' Node numbers are read as Object and converted here, so a non-numeric field
+                        ' throws at this point.
+                        NDN1(i, j) = CInt(mel(j))
+                    Next
+                Next i
+                If nm > 31 Then
+                    MsgBox("材料数エラー （材料数 =< 30 ） ")
                     FileClose(1)
                     Exit Sub
                 End If
-            Next i
 
-            With dgvRegionConn
-                .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
-                .CurrentCell = Nothing
-                .Columns.Clear()
-                .Columns.Add("RegionNo", "領域番号")
-                .Columns.Add("Bottom", "辺1")
-                .Columns.Add("Right", "辺2")
-                .Columns.Add("Top", "辺3")
-                .Columns.Add("Left", "辺4")
-                .Rows.Clear()
-                .Columns("RegionNo").Width = 70
-                .Columns("Bottom").Width = 50
-                .Columns("Right").Width = 50
-                .Columns("Top").Width = 50
-                .Columns("Left").Width = 50
-            End With
+                ''材料データ dgvMaterial
+                With dgvMaterial
+                    .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
+                    .CurrentCell = Nothing
+                    .Columns.Clear()
+                    .Columns.Add("MaterialNo", "材料番号")
+                    .Columns.Add("縦弾性係数", "縦弾性係数")
+                    .Columns.Add("ポアソン比", "ポアソン比")
+                    .Columns.Add("厚さ", "厚さ")
+                    .Rows.Clear()
+                End With
 
-            For i = 1 To region_no
-                ' Connection rows are stored under the region number read, so region numbers must
-                ' lie within 1 to 600.
-                Input(1, element) : Input(1, jt1(element, 1)) : Input(1, jt1(element, 2))
-                Input(1, jt1(element, 3)) : Input(1, jt1(element, 4))
-            Next i
-            For i = 1 To INRG1
-                dgvRegionConn.Rows.Add(i, jt1(i, 1), jt1(i, 2), jt1(i, 3), jt1(i, 4))
-            Next
-            ne = 0
-            np = 0
+                For i = 1 To nm
+                    Input(1, nd)
+                    Input(1, ee(i)) : Input(1, pp(i)) : Input(1, hh(i))
 
-            '' 領域分割データ dgvRegion
-            With dgvRegion
-                .CurrentCell = Nothing
-                .Columns.Clear()
-                .Columns.Add("RegionNo", "領域番号")
-                .Columns.Add("MaterialNo", "材料番号")
-                .Columns.Add("NRows", "行数")
-                .Columns.Add("NCols", "列数")
-                For j = 1 To 8
-                    .Columns.Add("Ndn" & j, "Ndn" & j)
-                Next
-                .Rows.Clear()
-                .Columns("RegionNo").Width = 60
-                .Columns("MaterialNo").Width = 60
-                .Columns("NRows").Width = 50
-                .Columns("NCols").Width = 50
-                .Columns("Ndn1").Width = 50
-                .Columns("Ndn2").Width = 50
-                .Columns("Ndn3").Width = 50
-                .Columns("Ndn4").Width = 50
-                .Columns("Ndn5").Width = 50
-                .Columns("Ndn6").Width = 50
-                .Columns("Ndn7").Width = 50
-                .Columns("Ndn8").Width = 50
-            End With
-            For i = 1 To region_no
-                Input(1, element) ''粗要素番号
-                Input(1, matNo) ''材料番号
-                Input(1, nrow(i)) '行列数
-                Input(1, ncol(i))
-                Input(1, mel(1)) : Input(1, mel(2)) : Input(1, mel(3)) : Input(1, mel(4))
-                Input(1, mel(5)) : Input(1, mel(6)) : Input(1, mel(7)) : Input(1, mel(8))
-                matnoArr(i) = matNo
-                dgvRegion.Rows.Add(element, matNo, nrow(i), ncol(i), mel(1), mel(2), mel(3), mel(4), mel(5), mel(6), mel(7), mel(8))
-                For j = 1 To 8
-                    ' Node numbers are read as Object and converted here, so a non-numeric field
-                    ' throws at this point.
-                    NDN1(i, j) = CInt(mel(j))
-                Next
-            Next i
-            If nm > 31 Then
-                MsgBox("材料数エラー （材料数 =< 30 ） ")
+                    dgvMaterial.Rows.Add(i, ee(i), pp(i), hh(i))
+                    ' Material numbers must run 1 to nm in order.
+                    If i <> nd Then
+                        MsgBox("データエラー  （材料データ） ")
+                        FileClose(1)
+                        Exit Sub
+                    End If
+
+                Next i
+            Finally
                 FileClose(1)
-                Exit Sub
-            End If
-
-            ''材料データ dgvMaterial
-            With dgvMaterial
-                .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
-                .CurrentCell = Nothing
-                .Columns.Clear()
-                .Columns.Add("MaterialNo", "材料番号")
-                .Columns.Add("縦弾性係数", "縦弾性係数")
-                .Columns.Add("ポアソン比", "ポアソン比")
-                .Columns.Add("厚さ", "厚さ")
-                .Rows.Clear()
-            End With
-
-            For i = 1 To nm
-                Input(1, nd)
-                Input(1, ee(i)) : Input(1, pp(i)) : Input(1, hh(i))
-
-                dgvMaterial.Rows.Add(i, ee(i), pp(i), hh(i))
-                ' Material numbers must run 1 to nm in order.
-                If i <> nd Then
-                    MsgBox("データエラー  （材料データ） ")
-                    FileClose(1)
-                    Exit Sub
-                End If
-
-            Next i
-            FileClose(1)
+            End Try
         End If
     End Sub
 
