@@ -382,18 +382,16 @@ Public Class Form1
 
         ' 荷重節点数の再集約
         nf = 0
-        ' nf counts nodes whose x or y load is nonzero, and iload(1 to nf) lists them.
+        ' nf counts nodes whose x or y load is nonzero.
         Dim countedLoadNodes(np) As Boolean
         For i = 1 To np
             If tf(2 * i - 1) <> 0 OrElse tf(2 * i) <> 0 Then
                 If Not countedLoadNodes(i) Then
                     nf += 1
-                    iload(nf) = i
                     countedLoadNodes(i) = True
                 End If
             End If
         Next
-        nload = nf
 
         ' 変位拘束節点
         ' 境界節点のリストを再集約
@@ -419,8 +417,18 @@ Public Class Form1
         ' 荷重節点
         ' 境界節点のリストを再集約
         ' 1. tf から nload と iload を再構成（重複防止）
+        ' Nodes whose load was entered as 0 leave iload first, so that iload(1 to nf) are the loaded
+        ' nodes.
+        Dim kept As Integer = 0
+        For i = 1 To nload
+            If tf(2 * iload(i) - 1) <> 0 OrElse tf(2 * iload(i)) <> 0 Then
+                kept += 1
+                iload(kept) = iload(i)
+            End If
+        Next
+        nload = kept
         For Each nodeNo In selectedNodes
-            ' iload was rebuilt from tf above, so every selected node with a nonzero load is found.
+            ' iload grows the same way, for selected nodes with a nonzero load.
             If tf(2 * nodeNo - 1) <> 0 OrElse tf(2 * nodeNo) <> 0 Then
                 Dim exists As Boolean = False
                 For i = 1 To nload
