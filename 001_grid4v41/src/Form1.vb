@@ -68,7 +68,7 @@ Public Class Form1
         荷重ToolStripMenuItem.Enabled = False
         表示ToolStripMenuItem.Enabled = False
 
-        TabControl1.Width = 403   ' ← お好みで
+        TabControl1.Width = 403
         TabControl1.Height = 317  ' ← タブが3つ表示されるくらい
 
         With dgvBasic
@@ -116,9 +116,9 @@ Public Class Form1
         With dgvRegion
             .Columns.Clear()
             .Columns.Add("RegionNo", "領域番号")
-            .Columns.Add("MaterialNo", "材料番号")  ' ← 追加
-            .Columns.Add("NRows", "行数")           ' ← 追加
-            .Columns.Add("NCols", "列数")           ' ← 追加
+            .Columns.Add("MaterialNo", "材料番号")
+            .Columns.Add("NRows", "行数")
+            .Columns.Add("NCols", "列数")
 
             For i = 1 To 8
                 .Columns.Add("Ndn" & i, "Ndn" & i)
@@ -126,9 +126,9 @@ Public Class Form1
 
             .Rows.Clear()
             .Columns("RegionNo").Width = 60
-            .Columns("MaterialNo").Width = 60       ' ← 追加
-            .Columns("NRows").Width = 50       ' ← 追加
-            .Columns("NCols").Width = 50       ' ← 追加
+            .Columns("MaterialNo").Width = 60
+            .Columns("NRows").Width = 50
+            .Columns("NCols").Width = 50
             .Columns("Ndn1").Width = 50
             .Columns("Ndn2").Width = 50
             .Columns("Ndn3").Width = 50
@@ -358,7 +358,6 @@ Public Class Form1
                     MessageBox.Show("いずれかの数値が不正です")
                 End If
             End If
-            ' mark_numの処理（必要なら）
             For Each nodeNo In selectedNodes
                 If Not markedNodes.Contains(nodeNo) Then
                     markedNodes.Add(nodeNo)
@@ -838,7 +837,7 @@ Public Class Form1
                     ll(ne) = CInt(fgx(i, j))
                     ' Each element keeps its region's material number, and later renumbering never
                     ' reorders elements.
-                    mm(ne) = matnoArr(inrg)              ' ← 追加（生成段階で割り当て）
+                    mm(ne) = matnoArr(inrg)
                 Next
             Next
         Next
@@ -1104,7 +1103,7 @@ Public Class Form1
         Dim xint, yint As Single
         Dim ix, jx, i, k1, inrg As Integer
         ' r is in pre-zoom units, so the circle still grows with zoomFactor.
-        Dim r As Single = 0.006 * PictureBox1.Width  ' ← ズーム無視で固定サイズ
+        Dim r As Single = 0.006 * PictureBox1.Width
         Dim thickPen As New Pen(Color.Black, 1.5F)  ' ← 1.5ピクセル厚い線（デフォルトより太い）
 
         For inrg = 1 To INRG1
@@ -1270,7 +1269,7 @@ Public Class Form1
                 New PointF(x3, y3),
                 New PointF(x4, y4)
             }
-            Dim matNo = mm(k1)  ' ← 追加（描画時に使用）
+            Dim matNo = mm(k1)
 
             ' 色の塗り：パレット範囲内の番号なら指定された色、それ以外は透過
             If matNo >= 1 AndAlso matNo <= maxNo Then
