@@ -55,7 +55,7 @@ Partial Class Form1
         Me.dgvBasic = New System.Windows.Forms.DataGridView()
         Me.Column1 = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.Column2 = New System.Windows.Forms.DataGridViewTextBoxColumn()
-        Me.ポアソン比 = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.材料数 = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.TabPage2 = New System.Windows.Forms.TabPage()
         Me.dgvNodes = New System.Windows.Forms.DataGridView()
         Me.Column3 = New System.Windows.Forms.DataGridViewTextBoxColumn()
@@ -326,7 +326,7 @@ Partial Class Form1
         'dgvBasic
         '
         Me.dgvBasic.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
-        Me.dgvBasic.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.Column1, Me.Column2, Me.ポアソン比})
+        Me.dgvBasic.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.Column1, Me.Column2, Me.材料数})
         Me.dgvBasic.Location = New System.Drawing.Point(6, 0)
         Me.dgvBasic.Name = "dgvBasic"
         Me.dgvBasic.Size = New System.Drawing.Size(258, 107)
@@ -344,11 +344,11 @@ Partial Class Form1
         Me.Column2.Name = "Column2"
         Me.Column2.Width = 70
         '
-        'ポアソン比
+        '材料数
         '
-        Me.ポアソン比.HeaderText = "材料数"
-        Me.ポアソン比.Name = "ポアソン比"
-        Me.ポアソン比.Width = 70
+        Me.材料数.HeaderText = "材料数"
+        Me.材料数.Name = "材料数"
+        Me.材料数.Width = 70
         '
         'TabPage2
         '
@@ -663,7 +663,7 @@ Partial Class Form1
     Friend WithEvents Column5 As DataGridViewTextBoxColumn
     Friend WithEvents Column1 As DataGridViewTextBoxColumn
     Friend WithEvents Column2 As DataGridViewTextBoxColumn
-    Friend WithEvents ポアソン比 As DataGridViewTextBoxColumn
+    Friend WithEvents 材料数 As DataGridViewTextBoxColumn
     Friend WithEvents FEMファイルToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents 保存ToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents Column6 As DataGridViewTextBoxColumn
