@@ -726,19 +726,19 @@ Public Class Form1
                 felx(i) = XP(nf1) : fely(i) = YP(nf1)
             Next
             ' Row spacing in the natural coordinate, with ksi going from +1 at row 1 down to -1 at
-            ' row nrow. Example: nrow = 5 gives xin = 0.5 and ksi = 1, 0.5, 0, -0.5, -1. nrow and
+            ' row nrow. Example: nrow = 5 gives ksiStep = 0.5 and ksi = 1, 0.5, 0, -0.5, -1. nrow and
             ' ncol must be at least 2, or the spacing divides by zero.
-            Dim xin As Single = 2.0 / (nrow(inrg) - 1)
-            Dim eta As Single = 2.0 / (ncol(inrg) - 1)
+            Dim ksiStep As Single = 2.0 / (nrow(inrg) - 1)
+            Dim itaStep As Single = 2.0 / (ncol(inrg) - 1)
             For i = 1 To nrow(inrg)
-                Dim ksi As Single = 1.0 - (i - 1) * xin
+                Dim ksi As Single = 1.0 - (i - 1) * ksiStep
                 For j = 1 To ncol(inrg)
                     ' ita runs from -1 at column 1 to +1 at column ncol. The fn values are
                     ' eight-node quadratic functions. Corners fn(1), fn(3), fn(5), fn(7) sit at
                     ' (ita, ksi) = (-1,-1), (1,-1), (1,1), (-1,1), with the midsides between them.
                     ' NDN1 must list the boundary points in that order: 1 at row nrow column 1, 3
                     ' at row nrow column ncol, 5 at row 1 column ncol, 7 at row 1 column 1.
-                    Dim ita As Single = -1.0 + (j - 1) * eta
+                    Dim ita As Single = -1.0 + (j - 1) * itaStep
 
                     ' 形状関数の定義
                     fn(1) = -0.25 * (1 - ita) * (1 - ksi) * (ita + ksi + 1)
@@ -1259,12 +1259,12 @@ Public Class Form1
         ' -----------------------------
         For k1 = 1 To ne
             Dim i1 = ii(k1), j1 = jj(k1), k2 = kk(k1), l1 = ll(k1)
-            Dim x1 = xxg(i1), y11 = yyg(i1)
+            Dim x1 = xxg(i1), y1 = yyg(i1)
             Dim x2 = xxg(j1), y2 = yyg(j1)
             Dim x3 = xxg(k2), y3 = yyg(k2)
             Dim x4 = xxg(l1), y4 = yyg(l1)
             Dim pts As PointF() = {
-                New PointF(x1, y11),
+                New PointF(x1, y1),
                 New PointF(x2, y2),
                 New PointF(x3, y3),
                 New PointF(x4, y4)
@@ -1424,17 +1424,17 @@ Public Class Form1
         Dim font As New Font("Century", 8)
         Dim font6 As New Font("Century", 6)
         Dim font4 As New Font("Century", 4)
-        Dim ksi1, ksi2, ksi3, ksi4, eta1, eta2, eta3, eta4 As Single
+        Dim x1, x2, x3, x4, y1, y2, y3, y4 As Single
         Dim xelem, yelem As Single
         Dim k1 As Integer
         For k1 = 1 To ne
-            ksi1 = xxg(ii(k1)) : eta1 = yyg(ii(k1))
-            ksi2 = xxg(jj(k1)) : eta2 = yyg(jj(k1))
-            ksi3 = xxg(kk(k1)) : eta3 = yyg(kk(k1))
-            ksi4 = xxg(ll(k1)) : eta4 = yyg(ll(k1)) '要素頂点座標
+            x1 = xxg(ii(k1)) : y1 = yyg(ii(k1))
+            x2 = xxg(jj(k1)) : y2 = yyg(jj(k1))
+            x3 = xxg(kk(k1)) : y3 = yyg(kk(k1))
+            x4 = xxg(ll(k1)) : y4 = yyg(ll(k1)) '要素頂点座標
             ' 要素中心座標を求める（頂点座標の平均）
-            xelem = (ksi1 + ksi2 + ksi3 + ksi4) / 4.0
-            yelem = (eta1 + eta2 + eta3 + eta4) / 4.0
+            xelem = (x1 + x2 + x3 + x4) / 4.0
+            yelem = (y1 + y2 + y3 + y4) / 4.0
             ' 要素番号の文字列を作成
             Dim elemText As String = k1.ToString()
             ' 文字列のサイズを取得（中心に描画するため）
@@ -1749,8 +1749,8 @@ Public Class Form1
                 If currentRowIndex < 0 Then Continue While
 
                 Dim currentRow = dgvRegion.Rows(currentRowIndex)
-                Dim nxCurrent = CInt(currentRow.Cells("NRows").Value)
-                Dim nyCurrent = CInt(currentRow.Cells("NCols").Value)
+                Dim nRowsCurrent = CInt(currentRow.Cells("NRows").Value)
+                Dim nColsCurrent = CInt(currentRow.Cells("NCols").Value)
 
                 ' 辺ごとに接続領域を確認
                 For edgeIndex = 1 To 4
@@ -1773,24 +1773,24 @@ Public Class Form1
                     If reverseEdge = 0 Then Continue For
 
                     ' 隣接して分割すべきか？
-                    Dim currentUsesNy = (edgeIndex = 2 Or edgeIndex = 4)
-                    Dim neighborUsesNy = (reverseEdge = 2 Or reverseEdge = 4)
+                    Dim currentUsesRows = (edgeIndex = 2 Or edgeIndex = 4)
+                    Dim neighborUsesRows = (reverseEdge = 2 Or reverseEdge = 4)
 
                     ' Example: region 1 has NRows = 5 and touches a neighbour through its edge 2.
                     ' If the neighbour's matching edge is 4, the neighbour gets NRows = 5. If the
                     ' neighbour's edge is 1, it gets NCols = 5.
-                    Dim newValue As Integer = If(currentUsesNy, nxCurrent, nyCurrent)
+                    Dim newValue As Integer = If(currentUsesRows, nRowsCurrent, nColsCurrent)
 
-                    If currentUsesNy = neighborUsesNy Then
+                    If currentUsesRows = neighborUsesRows Then
                         ' 辺が平行（方向一致）＝ 同じ値
-                        If neighborUsesNy Then
+                        If neighborUsesRows Then
                             dgvRegion.Rows(neighborRow).Cells("NRows").Value = newValue
                         Else
                             dgvRegion.Rows(neighborRow).Cells("NCols").Value = newValue
                         End If
                     Else
                         ' 垂直方向の辺に接続
-                        If neighborUsesNy Then
+                        If neighborUsesRows Then
                             dgvRegion.Rows(neighborRow).Cells("NRows").Value = newValue
                         Else
                             dgvRegion.Rows(neighborRow).Cells("NCols").Value = newValue
@@ -1885,9 +1885,9 @@ Public Class Form1
 
         FileClose(2)
         ' --- FEM解析を実行する isop41.exe を起動 ---
-        Dim Grid41exePath As String = Application.StartupPath & "\isop41.exe"
-        If System.IO.File.Exists(Grid41exePath) Then
-            Process.Start(Grid41exePath)
+        Dim isop41ExePath As String = Application.StartupPath & "\isop41.exe"
+        If System.IO.File.Exists(isop41ExePath) Then
+            Process.Start(isop41ExePath)
         Else
             MessageBox.Show("isop41.exeが見つかりません。")
         End If
