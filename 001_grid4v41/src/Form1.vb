@@ -901,8 +901,6 @@ Public Class Form1
                 hh(materialNo) = CSng(dgvMaterial.Rows(i).Cells("厚さ").Value)
             End If
         Next
-        Exit Sub
-
     End Sub
 
     Private Sub ClearAllVariables()
@@ -1220,7 +1218,6 @@ Public Class Form1
         End Try
     End Function
     Private Sub MeshDraw(g As Graphics)
-        Dim thickPen As New Pen(Color.Black, 1.5F)
         g.Clear(Color.White)
 
         ' -----------------------------
@@ -1348,26 +1345,8 @@ Public Class Form1
             Next
         End If
         ' 節点数と要素数の情報を表示
-        Dim font As New Font("MS UI Gothic", 8)
-        Dim brush As New SolidBrush(Color.Black)
-
-        ' 1行目の中身を組み立て
-        Dim noMeshLine As String = "要素数 = " & ne.ToString()
-        Dim noNodeLine As String = "節点数 = " & np.ToString()
-
-        ' テキストサイズを計測
-        Dim sizeMeshLine As SizeF = g.MeasureString(noMeshLine, font)
-        Dim sizeNodeLine As SizeF = g.MeasureString(noNodeLine, font)
-
-        ' PictureBox 上での右上位置を計算（幅に収まるように）
-        Dim pictureBoxWidth As Single = PictureBox1.Width
-        Dim textWidth As Single = Math.Max(sizeMeshLine.Width, sizeNodeLine.Width)
-        Dim textHeight As Single = sizeMeshLine.Height
-
         ' 描画を直接ではなくステータスバーに表示
-        Dim statusText As String = Space(140) & "節点数=" & np.ToString() & " , " & "要素数=" & ne.ToString()
-        ToolStripStatusLabel1.Text = statusText
-        thickPen.Dispose() : font.Dispose() : brush.Dispose()
+        ToolStripStatusLabel1.Text = Space(140) & "節点数=" & np.ToString() & " , " & "要素数=" & ne.ToString()
     End Sub
     Private Sub ShowMeshInfoOnPictureBox(g As Graphics)
         ' 表示内容を定義
@@ -1402,21 +1381,19 @@ Public Class Form1
         Dim font4 As New Font("Century", 4)
         Dim y, x As Single
         Dim k As Integer
-        With PictureBox1
-            For k = 1 To np
-                x = xxg(k)
-                y = yyg(k)
-                ' Labels are scaled by the zoom transform too, so smaller fonts are used as
-                ' zoomFactor grows.
-                If zoomFactor < 4 Then
-                    g.DrawString(Str(k), font, Brushes.Blue, x, y)
-                ElseIf zoomFactor < 7 Then
-                    g.DrawString(Str(k), font6, Brushes.Blue, x, y)
-                Else
-                    g.DrawString(Str(k), font4, Brushes.Blue, x, y)
-                End If
-            Next
-        End With
+        For k = 1 To np
+            x = xxg(k)
+            y = yyg(k)
+            ' Labels are scaled by the zoom transform too, so smaller fonts are used as
+            ' zoomFactor grows.
+            If zoomFactor < 4 Then
+                g.DrawString(Str(k), font, Brushes.Blue, x, y)
+            ElseIf zoomFactor < 7 Then
+                g.DrawString(Str(k), font6, Brushes.Blue, x, y)
+            Else
+                g.DrawString(Str(k), font4, Brushes.Blue, x, y)
+            End If
+        Next
         font.Dispose() : font6.Dispose() : font4.Dispose()
     End Sub
     Private Sub ElementNumberDraw(g As Graphics)
@@ -1817,7 +1794,6 @@ Public Class Form1
     End Function
 
     Private Sub 保存ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 保存ToolStripMenuItem.Click
-        Dim fileDialog As New SaveFileDialog()
         ' The solver input always goes to the same file beside the executable and is overwritten
         ' on each run.
         Dim tempPath As String = Application.StartupPath & "\isop4meshresult.tmp"
