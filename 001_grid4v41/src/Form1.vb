@@ -1846,9 +1846,9 @@ Public Class Form1
             ' One record per constrained node: node, x flag, x value, y flag, y value.
             Print(2, CStr(ibound(i)) & ",  ")
             Print(2, CStr(ifix(2 * ibound(i) - 1)) & " , ")
-            Print(2, CStr(Format(tu(2 * ibound(i) - 1), "General Number")) & ",  ")
+            Print(2, Format(tu(2 * ibound(i) - 1), "General Number") & ",  ")
             Print(2, CStr(ifix(2 * ibound(i))) & ",  ")
-            Print(2, CStr(Format(tu(2 * ibound(i)), "General Number")) & vbCrLf)
+            Print(2, Format(tu(2 * ibound(i)), "General Number") & vbCrLf)
         Next
         '' 荷重データの書き込み
         For i = 1 To nf
